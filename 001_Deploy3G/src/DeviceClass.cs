@@ -723,9 +723,7 @@ namespace Deploy3G
                         start = Convert.ToByte(txtBoxDeviceIP0.Text);
                         end = Convert.ToByte(txtBoxDeviceIPRange.Text);
 
-                        // A range needs end greater than start, so "10 to 10" is refused. The flag
-                        // is still raised, yet nothing below reads show_error, and the loop that
-                        // follows runs anyway.
+                        // A range needs end greater than start, so "10 to 10" is refused.
                         if (end - start <= 0 )
                         {
                             MessageBox.Show("IPaddress start greater than IP address end");
@@ -733,6 +731,10 @@ namespace Deploy3G
                         }
                     }
                 }
+
+                // After a range error nothing is added, as after the other errors.
+                if (show_error)
+                    return;
 
                 // This adds one device per fourth-octet value. For example, start 10 and end 12
                 // add devices 10, 11 and 12, all with the same network prefix and settings. With
@@ -759,10 +761,13 @@ namespace Deploy3G
                     tmp_device.Configuration = deviceConfig;
                     tmp_device.LadderProgramFileName = "";
                     // When the project has no devices yet, the first device is stored here and
-                    // nothing further runs for it. Later IDs in a range take the else branch,
+                    // marks the project modified. Later IDs in a range take the else branch,
                     // because DeviceList is no longer null.
                     if (activeProject.DeviceList == null)
+                    {
                         activeProject.DeviceList = new Device[] { tmp_device };
+                        Form1.isProjectModified = true;
+                    }
                     else
                     {
                         // A device with the same ID is removed from the list before the new one is

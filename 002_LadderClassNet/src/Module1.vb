@@ -74,6 +74,29 @@ Module Module1
     Public Const CONTROL_BIT_FILE As Byte = 15
     Public Const CW_BIT_FILE As Byte = 16
 
+    ''' <summary>
+    ''' The operand file ids under the names clsContact uses; CodeCommand writes them into the image.
+    ''' </summary>
+    Public Enum FileIds As Byte
+        FT_NO_TYPE = CONSTANT_ARG
+        FT_BIN_BIT = BIT_FILE
+        FT_IN_TYPE = INPUT_FILE
+        FT_OUT_TYPE = OUTPUT_FILE
+        FT_REG_BIT = N_BIT_FILE
+        FT_TMR_BIT = TIMER_BIT_FILE
+        FT_CNT_BIT = COUNTER_BIT_FILE
+        FT_TMR_NUMBER = TIMER_FILE
+        FT_CNT_NUMBER = COUNTER_FILE
+        FT_REG_NUMBER = REG_FILE
+        FT_TMR_CURRENT = TIMER_ACC_FILE
+        FT_CNT_CURRENT = COUNTER_ACC_FILE
+        FT_TMR_TEMP = TIMER_PRE_FILE
+        FT_CNT_TEMP = COUNTER_PRE_FILE
+        FT_CW_WORD = CONTROL_WORD_FILE
+        FT_CB_BIT = CONTROL_BIT_FILE
+        FT_CW_BIT = CW_BIT_FILE
+    End Enum
+
     Public Const STR_LDRFILE_INTEGER = "REG"
     Public Const STR_LDRFILE_BINARY = "BIN"
     Public Const STR_LDRFILE_TIMER = "TMR"
@@ -99,22 +122,16 @@ Module Module1
         Return GCHandle.Alloc(o, GCHandleType.Pinned).AddrOfPinnedObject.ToInt32
     End Function
 
-    Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef lpvDest As IntPtr, ByVal lpvSrc As Integer, ByVal cbLength As Long)
-
     ''' <summary>
-    ''' Copies the first two bytes in memory, which on little-endian hardware are the low 16 bits:
+    ''' Returns the low 16 bits:
     ''' &amp;H12345678 gives &amp;H5678, and HiWord gives &amp;H1234.
     ''' </summary>
     Public Function LoWord(ByRef DWord As Long) As Integer
-        Dim LWord As IntPtr = 0
-        CopyMemory(LWord, VarPtr(DWord), 2)
-        Return LWord
+        Return DWord And &HFFFFL
     End Function
 
     Public Function HiWord(ByRef DWord As Long) As Integer
-        Dim LWord As IntPtr = 0
-        CopyMemory(LWord, VarPtr(DWord) + 2, 2)
-        Return LWord
+        Return (DWord >> 16) And &HFFFFL
 
     End Function
 
@@ -123,15 +140,11 @@ Module Module1
     ''' not the top byte of the Long.
     ''' </summary>
     Public Function LoByte(ByRef DWord As Long) As Byte
-        Dim LWord As IntPtr = 0
-        CopyMemory(LWord, VarPtr(DWord), 1)
-        Return LWord
+        Return DWord And &HFFL
     End Function
 
     Public Function HiByte(ByRef DWord As Long) As Byte
-        Dim LWord As IntPtr = 0
-        CopyMemory(LWord, VarPtr(DWord) + 1, 1)
-        Return LWord
+        Return (DWord >> 8) And &HFFL
 
     End Function
 
@@ -139,13 +152,7 @@ Module Module1
     ''' Combines two bytes into hiByte * 256 + loByte, in the range 0 to 65535; 1 and 2 give 258.
     ''' </summary>
     Public Function Xlat2Int(ByVal hiByte As Byte, ByVal loByte As Byte) As Integer
-        Dim Lword(2) As Byte
-        Lword(0) = loByte
-        Lword(1) = hiByte
-
-        Dim SWord As IntPtr = 0
-        CopyMemory(SWord, VarPtr(Lword), 2)
-        Return SWord
+        Return CInt(hiByte) * 256 + loByte
     End Function
 
     ''' <summary>

@@ -386,7 +386,7 @@ Public Class clsContact
                         ' the TMR and CNT addresses use elsewhere.
                         If (TCIndex < 1 Or TCIndex > 25) Then Exit Function
 
-                    Case enmTCType.CU, enmTCType.CD
+                    Case enmTCType.UP_CNT, enmTCType.DN_CNT
 
                         FileId = FileIds.FT_CNT_NUMBER
                         If (TCIndex < 1 Or TCIndex > 10) Then Exit Function

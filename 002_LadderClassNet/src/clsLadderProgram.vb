@@ -348,8 +348,6 @@ FileError:
     End Function
     Public gLastFindContact As clsContact
 
-    Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef lpvDest As IntPtr, ByVal lpvSrc As Integer, ByVal cbLength As Long)
-
     ''' <summary>
     ''' Not v equals -v - 1, so each term is -(byte + 1). The final Not gives the sum of (byte + 1)
     ''' over offsets 0 to LadderSize - 1, minus one; bytes 1, 2, 3 give 8. Only the low 16 bits are
@@ -371,10 +369,8 @@ FileError:
             res = res + val
         Next I
 
-        Dim rVal As IntPtr = intWord
         res = Not res
-        CopyMemory(rVal, VarPtr(res), 2)
-        intWord = rVal
+        intWord = res And &HFFFF
 
 
         Return intWord
