@@ -10,7 +10,8 @@ namespace Deploy3G.Tests
     static class Ui
     {
         /// <summary>
-        /// Runs action while a timer hands each modal window that opens to handle, once. The
+        /// Runs action while a timer hands each modal window that opens to handle, once, when it is
+        /// on top. The
         /// handler runs after the tick, so that the timer still fires for the windows it opens.
         /// </summary>
         public static void WithDialogs(Action action, Action<Form> handle)
@@ -19,9 +20,10 @@ namespace Deploy3G.Tests
             Timer timer = new Timer { Interval = 100 };
             timer.Tick += (s, e) =>
             {
-                foreach (Form form in Application.OpenForms.Cast<Form>().ToArray())
-                    if (form.Modal && seen.Add(form))
-                        form.BeginInvoke((Action)(() => handle(form)));
+                // Only the window on top: one below it waits until it is back on top.
+                Form form = Application.OpenForms.Cast<Form>().LastOrDefault();
+                if (form != null && form.Modal && seen.Add(form))
+                    form.BeginInvoke((Action)(() => handle(form)));
             };
             timer.Start();
             try { action(); }
