@@ -1010,6 +1010,7 @@ namespace Deploy3G
             msg.LdrData[1] = 0x45;
 
             string[] buildIP = config.NetworkMask.Split('.');
+            subnetMask = (string[])subnetMask.Clone();
 
             for (int i = 0; i < 4; i++)
                 if(subnetMask[i] == "n")
@@ -1038,6 +1039,7 @@ namespace Deploy3G
             msg.LdrData[1] = 0x47;
 
             string[] buildIP = config.NetworkGateWay.Split('.');
+            gateway = (string[])gateway.Clone();
 
             for (int i = 0; i < 4; i++)
                 if (gateway[i] == "n")

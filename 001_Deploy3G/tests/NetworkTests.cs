@@ -114,18 +114,30 @@ namespace Deploy3G.Tests
         }
 
         [Fact]
-        public void ABulkUpdateSetsTheHundredsOfEachUnit()
+        public void ABulkUpdateSetsTheHundredsOfEachUnitAndKeepsItsOwnOctetsWhereABoxIsBlank()
         {
-            Select(5, 7);
-            Ui.WithDialogs(() => Ui.Click(main, "btnConfigure"), dialog =>
+            using (LadderUnit unit9 = new LadderUnit(9))
             {
-                if (!(dialog is DeviceClass)) { Ui.Answer(dialog, "OK"); return; }
-                Ui.Find(dialog, "txtBoxDeviceIP0").Text = "1xx";
-                Ui.Click(dialog, "btnSave");
-            });
-            Assert.Equal(105, unit5.DeviceID);
-            Assert.Equal(107, unit7.DeviceID);
-            Assert.Equal("255.255.255.0", string.Join(".", unit5.NetworkMask));
+                unit9.NetworkMask = new byte[] { 255, 255, 0, 0 };
+                unit9.NetworkGateWay = new byte[] { 10, 1, 1, 1 };
+                main.ScanNetwork();
+                Select(5, 7, 9);
+                Ui.WithDialogs(() => Ui.Click(main, "btnConfigure"), dialog =>
+                {
+                    if (!(dialog is DeviceClass)) { Ui.Answer(dialog, "OK"); return; }
+                    Ui.Find(dialog, "txtBoxDeviceIP0").Text = "1xx";
+                    Ui.Find(dialog, "txtSubnetMask0").Text = "128";
+                    Ui.Find(dialog, "txtGateWay0").Text = "254";
+                    Ui.Click(dialog, "btnSave");
+                });
+                Assert.Equal(105, unit5.DeviceID);
+                Assert.Equal(107, unit7.DeviceID);
+                Assert.Equal(109, unit9.DeviceID);
+                Assert.Equal("255.255.255.128", string.Join(".", unit5.NetworkMask));
+                Assert.Equal("255.255.0.128", string.Join(".", unit9.NetworkMask));
+                Assert.Equal("127.0.0.254", string.Join(".", unit5.NetworkGateWay));
+                Assert.Equal("10.1.1.254", string.Join(".", unit9.NetworkGateWay));
+            }
         }
 
         [Fact]
