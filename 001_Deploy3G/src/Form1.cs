@@ -30,6 +30,7 @@ namespace Deploy3G
         public DeviceLocation[] nwklistViewDevices = new DeviceLocation[254];
 
         XmlSerializer xs = new XmlSerializer(typeof(ProjectConfiguration));
+        const string ProjectFileFilter = "Deploy3G project (*.xml)|*.xml|All files (*.*)|*.*";
 
         /// <summary>
         /// hostIP is the address to start on; null takes the first IPv4 address of this machine.
@@ -90,7 +91,7 @@ namespace Deploy3G
             if (askPath || path == null)
             {
                 SaveFileDialog dialog = new SaveFileDialog();
-                dialog.Filter = "Deploy3G project (*.xml)|*.xml|All files (*.*)|*.*";
+                dialog.Filter = ProjectFileFilter;
                 if (dialog.ShowDialog() != DialogResult.OK)
                     return false;
                 path = dialog.FileName;
@@ -175,7 +176,7 @@ namespace Deploy3G
             if (!ConfirmSave())
                 return;
             OpenFileDialog dialog = new OpenFileDialog();
-            dialog.Filter = "Deploy3G project (*.xml)|*.xml|All files (*.*)|*.*";
+            dialog.Filter = ProjectFileFilter;
             if (dialog.ShowDialog() == DialogResult.OK)
                 OpenProject(dialog.FileName);
         }
