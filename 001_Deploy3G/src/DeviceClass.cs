@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Xml.Serialization;
 using System.IO;
+using System.Globalization;
 
 
 namespace Deploy3G
@@ -139,7 +140,7 @@ namespace Deploy3G
                     {
                         // Firmware is parsed as a float, so a version string that is not numeric
                         // throws here.
-                        if(Convert.ToSingle(dl.firmwareVersion) < 6.28)
+                        if(Convert.ToSingle(dl.firmwareVersion, CultureInfo.InvariantCulture) < 6.28)
                         {
                             foundBadFirmware = true;
                             break;
@@ -212,7 +213,7 @@ namespace Deploy3G
                 {
                     // A single device with firmware older than 6.28 cannot take a mask or gateway,
                     // so those boxes are locked.
-                    if (Convert.ToSingle(nwkSelectDevices[0].firmwareVersion) < 6.28)
+                    if (Convert.ToSingle(nwkSelectDevices[0].firmwareVersion, CultureInfo.InvariantCulture) < 6.28)
                     {
                         txtSubnetMask3.Enabled = false;
                         txtSubnetMask2.Enabled = false;
@@ -490,7 +491,7 @@ namespace Deploy3G
                     }
                     else if (!Form1.nwkInstance.DownloadIPConfiguration(nwkSelectDevices[i], nwkDeviceId, subnetMask, gateWay))
                     {
-                        if (Convert.ToSingle(nwkSelectDevices[i].firmwareVersion) < 6.28)
+                        if (Convert.ToSingle(nwkSelectDevices[i].firmwareVersion, CultureInfo.InvariantCulture) < 6.28)
                         {
                             s3 += nwkSelectDevices[i].DeviceId + ", ";
                         }
@@ -701,6 +702,14 @@ namespace Deploy3G
             // Edit mode replaces the Configuration of the entry found at load time by deviceIndex.
             if (configurationState == MODIFY_DEVICE_CONFIGURATION)
             {
+                // A new ID that another project device already has is refused, so no two devices
+                // share an ID.
+                for (int k = 0; k < activeProject.DeviceList.Length; k++)
+                    if (k != deviceIndex && Convert.ToInt16(activeProject.DeviceList[k].Configuration.DeviceID) == Convert.ToInt16(currDeviceConfig.DeviceID))
+                    {
+                        MessageBox.Show("Device No." + currDeviceConfig.DeviceID + " already exists.");
+                        return;
+                    }
                 activeProject.DeviceList[deviceIndex].Configuration = currDeviceConfig;
                 Form1.isProjectModified = true;
             }
@@ -711,9 +720,9 @@ namespace Deploy3G
 
                 if (!string.IsNullOrEmpty(txtBoxDeviceIPRange.Text))
                 {
-                    // Each end is checked as an Int32 first, because Convert.ToByte on a value
-                    // over 255 throws here, outside any try block.
-                    if (Convert.ToInt32(txtBoxDeviceIP0.Text) > 254 || Convert.ToInt32(txtBoxDeviceIPRange.Text) > 254)
+                    // The range end is checked as an Int32 first, because Convert.ToByte on text
+                    // that is not a number from 0 to 255 throws here, outside any try block.
+                    if (!int.TryParse(txtBoxDeviceIPRange.Text, out int rangeEnd) || rangeEnd < 0 || Convert.ToInt32(txtBoxDeviceIP0.Text) > 254 || rangeEnd > 254)
                     {
                         MessageBox.Show("IP address range must be from 0 to 254");
                         show_error = true;

@@ -5,6 +5,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Net.Sockets;
+using System.Globalization;
 
 namespace Deploy3G
 {
@@ -72,7 +73,7 @@ namespace Deploy3G
                 try
                 {
                     firmVersion = deviceLocation.firmwareVersion;
-                    firmwareVersion = Convert.ToSingle(deviceLocation.firmwareVersion);
+                    firmwareVersion = Convert.ToSingle(deviceLocation.firmwareVersion, CultureInfo.InvariantCulture);
                 }
                 catch { }
             }
@@ -303,6 +304,9 @@ namespace Deploy3G
             {
                 components.Dispose();
             }
+            // The status socket bound in Load goes with the window, after the timer that uses it.
+            if (disposing && socket != null)
+                socket.Close();
             base.Dispose(disposing);
         }
 

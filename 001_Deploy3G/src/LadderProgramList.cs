@@ -33,7 +33,7 @@ namespace Deploy3G
                     // Each file is named exactly after the program, with no extension; an existing
                     // file of that name is overwritten.
                     string x = directory.SelectedPath + "\\" + activeladderprograms.ElementAt(indexChecked).ProgramName;
-                    System.IO.TextWriter file = new System.IO.StreamWriter(x);
+                    using System.IO.TextWriter file = new System.IO.StreamWriter(x);
                     string y = activeladderprograms.ElementAt(indexChecked).Code;
                     file.Write(y);
                     file.Close(); 

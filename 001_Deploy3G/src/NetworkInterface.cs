@@ -5,6 +5,7 @@ using System.Net.NetworkInformation;
 using System.Windows.Forms;
 using System.Timers;
 using System.Runtime.InteropServices;
+using System.Globalization;
 using LadderClass.Net;
 
 
@@ -261,7 +262,7 @@ namespace Deploy3G
                         for (int i = 0; i < Form1.nwklistViewLastAddedDeviceCounter && i < nwklistViewDevices.Length; i++)
                         {
                             if (nwklistViewDevices[i].DeviceId == IPdigit4)
-                                nwklistViewDevices[i].firmwareVersion = pLdrPacket.LdrData[3].ToString() + '.' + pLdrPacket.LdrData[2].ToString();
+                                nwklistViewDevices[i].firmwareVersion = pLdrPacket.LdrData[3].ToString() + '.' + pLdrPacket.LdrData[2].ToString("00");
                         }
 
                     }
@@ -383,7 +384,7 @@ namespace Deploy3G
             String LadderCode = "";
 
             IPEndPoint localMsgEp = new IPEndPoint(hostIP, 0);
-            Socket lmMsgSock = new Socket(localMsgEp.Address.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
+            using Socket lmMsgSock = new Socket(localMsgEp.Address.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
             lmMsgSock.Bind(localMsgEp);
 
 
@@ -412,7 +413,7 @@ namespace Deploy3G
                 }
 
             string tempLadderFile = System.IO.Path.GetTempPath() + deviceID.ToString();
-            System.IO.TextWriter tw = new System.IO.StreamWriter(tempLadderFile);
+            using System.IO.TextWriter tw = new System.IO.StreamWriter(tempLadderFile);
             tw.Write(LadderCode);
             tw.Close();
 
@@ -704,7 +705,7 @@ namespace Deploy3G
                 if (tempDevice.DeviceId == DeviceId)
                     targetdevice = tempDevice;
 
-            if (Convert.ToSingle(targetdevice.firmwareVersion) < 6.28)
+            if (Convert.ToSingle(targetdevice.firmwareVersion, CultureInfo.InvariantCulture) < 6.28)
             {
                 cfg3ack = true;
                 cfg4ack = true;
@@ -947,7 +948,7 @@ namespace Deploy3G
             IPEndPoint localMsgEp = new IPEndPoint(hostIP, 0);
 
             // Create the ethernet messaging socket
-            Socket lmMsgSock = new Socket(localMsgEp.Address.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
+            using Socket lmMsgSock = new Socket(localMsgEp.Address.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
             lmMsgSock.Bind(localMsgEp);
 
 
@@ -1060,7 +1061,7 @@ namespace Deploy3G
         {
             IPEndPoint localMsgEp = new IPEndPoint(hostIP, 0);
             // Create the ethernet messaging socket
-            Socket lmMsgSock = new Socket(localMsgEp.Address.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
+            using Socket lmMsgSock = new Socket(localMsgEp.Address.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
             lmMsgSock.Bind(localMsgEp);
 
 
@@ -1164,7 +1165,7 @@ namespace Deploy3G
 
             Boolean installBaseVersion = false;
             foreach (DeviceLocation device in Form1.CurrentInstance.nwklistViewDevices)
-                if (device.DeviceId == DevID && Convert.ToSingle(device.firmwareVersion) < 6.28)
+                if (device.DeviceId == DevID && Convert.ToSingle(device.firmwareVersion, CultureInfo.InvariantCulture) < 6.28)
                     installBaseVersion = true;
 
             //send the packet, and wait for the response from the device
@@ -1276,7 +1277,7 @@ namespace Deploy3G
 
                 TimeSpan ts = DateTime.Now - startTime;
 
-                if (ts.Milliseconds > 500)
+                if (ts.TotalMilliseconds > 500)
                 {
                     msg.LdrData[0] = DevID;
                     msg.LdrData[1] = DNT_SYS_CMDS;

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
 using LadderUnitStub;
@@ -9,11 +10,14 @@ namespace Deploy3G.Tests
     public class NetworkTests : IDisposable
     {
         LadderUnit unit5 = new LadderUnit(5, 629, 0x5A);
-        LadderUnit unit7 = new LadderUnit(7, 620);
+        LadderUnit unit7 = new LadderUnit(7, 605);
         Form1 main = new Form1("127.0.0.1");
+        CultureInfo culture = CultureInfo.CurrentCulture;
 
+        // Firmware versions are read as a user whose locale writes decimals with a comma sees them.
         public NetworkTests()
         {
+            CultureInfo.CurrentCulture = new CultureInfo("de-DE");
             main.Show();
             main.ScanNetwork();
         }
@@ -23,6 +27,7 @@ namespace Deploy3G.Tests
             main.Dispose();
             unit5.Dispose();
             unit7.Dispose();
+            CultureInfo.CurrentCulture = culture;
         }
 
         static string Contact(int type, int position, string address = "")
@@ -47,7 +52,7 @@ namespace Deploy3G.Tests
             DeviceLocation[] found = main.nwklistViewDevices.Take(2).OrderBy(d => d.DeviceId).ToArray();
             Assert.Equal(new[] { 5, 7 }, found.Select(d => d.DeviceId));
             Assert.Equal(new[] { "65535", "65535" }, found.Select(d => d.checkSum));
-            Assert.Equal(new[] { "6.29", "6.20" }, found.Select(d => d.firmwareVersion));
+            Assert.Equal(new[] { "6.29", "6.05" }, found.Select(d => d.firmwareVersion));
             Assert.Equal("5 : 65535\nv6.29", ((ListView)Ui.Find(main, "listViewNetworkDevices")).Items.Cast<ListViewItem>().Select(i => i.Text).Min());
         }
 
@@ -106,7 +111,8 @@ namespace Deploy3G.Tests
             Assert.False(unit5.ProgramMode);
 
             // Below firmware 6.28 a unit has no mask or gateway, and none is asked for or sent.
-            DeviceConfiguration old = Form1.nwkInstance.getDeviceConfiguration(7);
+            DeviceConfiguration old = null;
+            Ui.WithDialogs(() => old = Form1.nwkInstance.getDeviceConfiguration(7), box => Ui.Answer(box, "OK"));
             Assert.Null(old.NetworkMask);
             old.HostID = "4";
             Assert.True(Form1.nwkInstance.DownloadConfiguration(old, 7));
@@ -122,9 +128,10 @@ namespace Deploy3G.Tests
                 unit9.NetworkGateWay = new byte[] { 10, 1, 1, 1 };
                 main.ScanNetwork();
                 Select(5, 7, 9);
+                bool warned = false;
                 Ui.WithDialogs(() => Ui.Click(main, "btnConfigure"), dialog =>
                 {
-                    if (!(dialog is DeviceClass)) { Ui.Answer(dialog, "OK"); return; }
+                    if (!(dialog is DeviceClass)) { warned |= dialog.Text == "Warning"; Ui.Answer(dialog, "OK"); return; }
                     Ui.Find(dialog, "txtBoxDeviceIP0").Text = "1xx";
                     Ui.Find(dialog, "txtSubnetMask0").Text = "128";
                     Ui.Find(dialog, "txtGateWay0").Text = "254";
@@ -133,6 +140,8 @@ namespace Deploy3G.Tests
                 Assert.Equal(105, unit5.DeviceID);
                 Assert.Equal(107, unit7.DeviceID);
                 Assert.Equal(109, unit9.DeviceID);
+                // Unit 7's firmware, 6.05, is older than 6.28 and takes no mask or gateway.
+                Assert.True(warned);
                 Assert.Equal("255.255.255.128", string.Join(".", unit5.NetworkMask));
                 Assert.Equal("255.255.0.128", string.Join(".", unit9.NetworkMask));
                 Assert.Equal("127.0.0.254", string.Join(".", unit5.NetworkGateWay));
@@ -163,6 +172,13 @@ namespace Deploy3G.Tests
 
             properties.Close();
             Assert.Empty(Form1.propertiesList);
+
+            // Below firmware 6.29 the force controls are hidden.
+            Select(7);
+            Ui.WithDialogs(() => Ui.Click(main, "btnProperties"), box => Ui.Answer(box, "OK"));
+            properties = Form1.propertiesList.Single();
+            Assert.False(Ui.Find(properties, "forceOutputOn1").Visible);
+            properties.Close();
         }
     }
 }

@@ -46,8 +46,11 @@ namespace Deploy3G.Tests
             Assert.Equal(new[] { "10", "20", "21", "22" }, Form1.activeProject.DeviceList.Select(d => d.Configuration.DeviceID));
             Assert.Equal(4, ((ListView)Ui.Find(main, "listViewProjectDevices")).Items.Count);
 
-            // A range whose end is not above its start adds nothing.
+            // A range whose end is not above its start, or is not a number from 0 to 254, adds
+            // nothing.
             AddDevices("30", "30");
+            AddDevices("30", "x4");
+            AddDevices("30", "-5");
             Assert.Equal(4, Form1.activeProject.DeviceList.Length);
         }
 

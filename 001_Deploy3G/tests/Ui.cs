@@ -12,10 +12,12 @@ namespace Deploy3G.Tests
         /// <summary>
         /// Runs action while a timer hands each modal window that opens to handle, once, when it is
         /// on top. The
-        /// handler runs after the tick, so that the timer still fires for the windows it opens.
+        /// handler runs after the tick, so that the timer still fires for the windows it opens. An
+        /// exception in the handler closes its window and is thrown again once action returns.
         /// </summary>
         public static void WithDialogs(Action action, Action<Form> handle)
         {
+            Exception error = null;
             HashSet<Form> seen = new HashSet<Form>();
             Timer timer = new Timer { Interval = 100 };
             timer.Tick += (s, e) =>
@@ -23,11 +25,17 @@ namespace Deploy3G.Tests
                 // Only the window on top: one below it waits until it is back on top.
                 Form form = Application.OpenForms.Cast<Form>().LastOrDefault();
                 if (form != null && form.Modal && seen.Add(form))
-                    form.BeginInvoke((Action)(() => handle(form)));
+                    form.BeginInvoke((Action)(() =>
+                    {
+                        try { handle(form); }
+                        catch (Exception failure) { error = failure; form.Close(); }
+                    }));
             };
             timer.Start();
             try { action(); }
             finally { timer.Dispose(); }
+            if (error != null)
+                throw error;
         }
 
         public static Control Find(Form form, string name)

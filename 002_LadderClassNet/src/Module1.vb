@@ -115,11 +115,13 @@ Module Module1
     End Structure
 
     ''' <summary>
-    ''' Pins o and returns its address as a 32-bit integer. A value type is boxed on the way in, so
-    ''' the address is of the boxed copy, not the caller's variable.
+    ''' Returns the address of o, pinned only while it is read, as a 64-bit integer. A value type is
+    ''' boxed on the way in, so the address is of the boxed copy, not the caller's variable.
     ''' </summary>
-    Public Function VarPtr(ByVal o As Object) As Integer
-        Return GCHandle.Alloc(o, GCHandleType.Pinned).AddrOfPinnedObject.ToInt32
+    Public Function VarPtr(ByVal o As Object) As Long
+        Dim Pin As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
+        VarPtr = Pin.AddrOfPinnedObject.ToInt64
+        Pin.Free()
     End Function
 
     ''' <summary>

@@ -69,6 +69,7 @@ Public Class clsLadderProgram
         ResetRungNumbers()
         Exit Function
 FileError:
+        FileClose(2)
         MsgBox("Unable to open ladder file", MsgBoxStyle.Critical)
         On Error GoTo 0
     End Function
@@ -343,8 +344,10 @@ FileError:
 
     End Sub
 
-    Function VarPtr(ByVal o As Object) As Integer
-        Return GCHandle.Alloc(o, GCHandleType.Pinned).AddrOfPinnedObject.ToInt32
+    Function VarPtr(ByVal o As Object) As Long
+        Dim Pin As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
+        VarPtr = Pin.AddrOfPinnedObject.ToInt64
+        Pin.Free()
     End Function
     Public gLastFindContact As clsContact
 

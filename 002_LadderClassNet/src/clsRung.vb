@@ -108,11 +108,13 @@ Public Class clsRung
 
     ''' <summary>
     ''' Collection has no replace-by-index, so the item at the lower index is removed and re-added
-    ''' after index n - 1 under its rebuilt key. It ends at index n, and the items between shift
-    ''' down one place.
+    ''' after index n - 1 under its rebuilt key, which puts it at index n. The item that was at n,
+    ''' now at n - 1, is then removed and re-added before index m, so the two trade places and the
+    ''' items between stay where they were.
     ''' </summary>
     Private Sub InterChange(ByVal m As Integer, ByVal n As Integer, ByRef cList As Collection)
         Dim V As Object
+        Dim W As Object
         Dim T As Integer
         Dim K As String
 
@@ -126,5 +128,8 @@ Public Class clsRung
         cList.Remove(m)
         K = CStr(V.Position) & CStr(V.Level)
         cList.Add(V, K, after:=n - 1)
+        W = cList.Item(n - 1)
+        cList.Remove(n - 1)
+        cList.Add(W, CStr(W.Position) & CStr(W.Level), before:=m)
     End Sub
 End Class
