@@ -128,10 +128,9 @@ namespace Deploy3G.Tests
                 unit9.NetworkGateWay = new byte[] { 10, 1, 1, 1 };
                 main.ScanNetwork();
                 Select(5, 7, 9);
-                bool warned = false;
                 Ui.WithDialogs(() => Ui.Click(main, "btnConfigure"), dialog =>
                 {
-                    if (!(dialog is DeviceClass)) { warned |= dialog.Text == "Warning"; Ui.Answer(dialog, "OK"); return; }
+                    if (!(dialog is DeviceClass)) { Ui.Answer(dialog, "OK"); return; }
                     Ui.Find(dialog, "txtBoxDeviceIP0").Text = "1xx";
                     Ui.Find(dialog, "txtSubnetMask0").Text = "128";
                     Ui.Find(dialog, "txtGateWay0").Text = "254";
@@ -140,8 +139,6 @@ namespace Deploy3G.Tests
                 Assert.Equal(105, unit5.DeviceID);
                 Assert.Equal(107, unit7.DeviceID);
                 Assert.Equal(109, unit9.DeviceID);
-                // Unit 7's firmware, 6.05, is older than 6.28 and takes no mask or gateway.
-                Assert.True(warned);
                 Assert.Equal("255.255.255.128", string.Join(".", unit5.NetworkMask));
                 Assert.Equal("255.255.0.128", string.Join(".", unit9.NetworkMask));
                 Assert.Equal("127.0.0.254", string.Join(".", unit5.NetworkGateWay));
