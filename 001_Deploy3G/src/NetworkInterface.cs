@@ -137,22 +137,20 @@ namespace Deploy3G
 
         public void SendMessage2Device(Socket lmMsgSock, byte IPdigit4, LDRMsgENet pTxStruct)
         {
-            SendMessage2Device(lmMsgSock, IPdigit4, pTxStruct, (ushort)(8));
+            SendMessage2Device(lmMsgSock, IPdigit4, pTxStruct, 8);
         }
 
         public void SendMessage2Device(Socket lmMsgSock, byte IPdigit4, LDRMsgENet pTxStruct, ushort PktLen)
         {
-            IPHostEntry pc = Dns.GetHostEntry(Dns.GetHostName());
-            
             byte[]   bytIP = hostIP.GetAddressBytes();
             bytIP[3] = IPdigit4;
-            IPAddress bindAddr = new IPAddress(bytIP);
-            IPEndPoint targetMsgEp = new IPEndPoint(bindAddr, 44818);
+            IPAddress deviceAddr = new IPAddress(bytIP);
+            IPEndPoint targetMsgEp = new IPEndPoint(deviceAddr, 44818);
 
             LDRMsgENet pMsg = new LDRMsgENet();
 
-            pMsg.LdrMsgSign = (UInt16)0xDABA;
-            pMsg.SessionID = (UInt32)0x9A8A7B6B;
+            pMsg.LdrMsgSign = 0xDABA;
+            pMsg.SessionID = 0x9A8A7B6B;
             pMsg.Len = PktLen;
             pMsg.LdrData = pTxStruct.LdrData;
 
@@ -167,7 +165,7 @@ namespace Deploy3G
             byte[] bytes = new byte[100];
             string rCheckSum = "";
 
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, (int)0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
 
             while (mMsgSock.Available > 0)
             {
@@ -179,8 +177,8 @@ namespace Deploy3G
 
                 ByteArrayToStructure(bytes, ref pLdrPacket);
 
-                if ((pLdrPacket).LdrMsgSign == (UInt16)0xDABA &&
-                    (pLdrPacket).SessionID == (UInt32)0x9A8A7B6B &&
+                if ((pLdrPacket).LdrMsgSign == 0xDABA &&
+                    (pLdrPacket).SessionID == 0x9A8A7B6B &&
                     (pLdrPacket).Len >= 2)
                 {
                     IPEndPoint tempRemoteEP = (IPEndPoint)targetMsgEp;
@@ -201,7 +199,7 @@ namespace Deploy3G
         {
             LDRMsgENet pLdrPacket = new LDRMsgENet();
             byte[] bytes = new byte[100];
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, 0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
             Boolean alreadyExistDevice = false;
             int addedDeviceCount = 0;
             
@@ -223,8 +221,8 @@ namespace Deploy3G
                 byte[] address = tempRemoteEP.Address.GetAddressBytes();
                 int IPdigit4 = address[3];
 
-                if (pLdrPacket.LdrMsgSign == (UInt16)0xDABA &&
-                    pLdrPacket.SessionID == (UInt32)0x9A8A7B6B &&
+                if (pLdrPacket.LdrMsgSign == 0xDABA &&
+                    pLdrPacket.SessionID == 0x9A8A7B6B &&
                     pLdrPacket.Len >= 2)
                 {
                     if (pLdrPacket.LdrData[1] == (DNT_DNLOAD_CMDS | RESPONCE_MSK) &&
@@ -326,12 +324,12 @@ namespace Deploy3G
             queryChecksumMsg.LdrData[1] = DNT_DNLOAD_CMDS;
             queryChecksumMsg.LdrData[2] = LDR_DNLOAD_STATUS;
 
-            SendMessage2Device(mMsgSock, deviceID, queryChecksumMsg, (ushort)3);
+            SendMessage2Device(mMsgSock, deviceID, queryChecksumMsg, 3);
             int count = 250;
 
             //check the response from the device
             byte[] ldrbytes = new byte[100];
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, (int)0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
             LDRMsgENet pLdrPacket = new LDRMsgENet();
 
             while ((--count) != 0)
@@ -349,17 +347,11 @@ namespace Deploy3G
 
                     if (pLdrPacket.LdrData[1] == (DNT_DNLOAD_CMDS | RESPONCE_MSK))
                     {
-                        byte byte_1 = (byte)((pLdrPacket).LdrData[3]);
-                        byte byte_2 = (byte)((pLdrPacket).LdrData[4]);
+                        int size = (pLdrPacket).LdrData[4] << 8;
+                        size |= (pLdrPacket).LdrData[3];
 
-                        int size = ((int)byte_2) << 8;
-                        size |= ((int)byte_1);
-
-                        byte_1 = (byte)((pLdrPacket).LdrData[5]);
-                        byte_2 = (byte)((pLdrPacket).LdrData[6]);
-
-                        int checksum = ((int)byte_2) << 8;
-                        checksum |= ((int)byte_1);
+                        int checksum = (pLdrPacket).LdrData[6] << 8;
+                        checksum |= (pLdrPacket).LdrData[5];
 
                         if ((pLdrPacket).LdrData[7] == LDR_DNLOAD_STATUS)
                             return (LadderSize == size) && (LadderCheckSum == checksum);
@@ -377,7 +369,7 @@ namespace Deploy3G
         public Boolean dowloadLadderProgram(byte deviceID, Boolean SyncMode)
         {
             byte[] ldrbytes = new byte[100];
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, (int)0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
             LDRMsgENet pLdrPacket = new LDRMsgENet();
 
             string LadderFile = "";
@@ -617,7 +609,7 @@ namespace Deploy3G
                             msg.LdrData[2] = 0x03;
 
                             //send the packet, and wait for the response from the device
-                            SendMessage2Device(lmMsgSock, deviceID, msg, (ushort)3);
+                            SendMessage2Device(lmMsgSock, deviceID, msg, 3);
                             System.Threading.Thread.Sleep(5);
 
                             msg.LdrData[0] = deviceID;
@@ -625,7 +617,7 @@ namespace Deploy3G
                             msg.LdrData[2] = 0x02;
 
                             //send the packet, and wait for the response from the device
-                            SendMessage2Device(lmMsgSock, deviceID, msg, (ushort)3);
+                            SendMessage2Device(lmMsgSock, deviceID, msg, 3);
 
                             System.Threading.Thread.Sleep(5);
                             break;
@@ -660,7 +652,7 @@ namespace Deploy3G
             msg.LdrData[2] = LDR_DNLOAD_STATUS;
 
             //send the packet, and wait for the response from the device
-            SendMessage2Device(lmMsgSock, deviceID, msg, (ushort)3);
+            SendMessage2Device(lmMsgSock, deviceID, msg, 3);
 
 	         System.Threading.Thread.Sleep(5);
 
@@ -689,7 +681,7 @@ namespace Deploy3G
             //check the response from the device
             LDRMsgENet pLdrPacket = new LDRMsgENet();
             byte[] bytes = new byte[100];
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, (int)0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
             DeviceConfiguration devConfig = new DeviceConfiguration();
             Boolean cfg1ack = false;
             Boolean cfg2ack = false;
@@ -724,8 +716,8 @@ namespace Deploy3G
 
                     ByteArrayToStructure(bytes, ref pLdrPacket);
 
-                    if ((pLdrPacket).LdrMsgSign == (UInt16)0xDABA &&
-                        (pLdrPacket).SessionID == (UInt32)0x9A8A7B6B &&
+                    if ((pLdrPacket).LdrMsgSign == 0xDABA &&
+                        (pLdrPacket).SessionID == 0x9A8A7B6B &&
                         (pLdrPacket).Len >= 2)
                     {
                         if ((pLdrPacket).LdrData[1] == (DNT_GET_CFG1 | RESPONCE_MSK))
@@ -1076,7 +1068,7 @@ namespace Deploy3G
             System.Threading.Thread.Sleep(3);
 
             msg.LdrData[0] = DevID;
-            msg.LdrData[1] = (byte)57;
+            msg.LdrData[1] = 57;
 
             if(currDeviceConfig.HostID.ToUpper() == "NONE")
                 msg.LdrData[2] = 0xFF;
@@ -1229,7 +1221,7 @@ namespace Deploy3G
         Boolean CheckCFGResponse(Socket mMsgSock, byte DevID, int MsgType, Boolean RunModeOnExit)
         {
             byte[] bytes = new byte[100];
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, (int)0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
             LDRMsgENet pLdrPacket = new LDRMsgENet();
 
             DateTime startTime = DateTime.Now;
@@ -1251,14 +1243,10 @@ namespace Deploy3G
 
                     ByteArrayToStructure(bytes, ref pLdrPacket);
 
-                    if (pLdrPacket.LdrMsgSign == (UInt16)0xDABA &&
-                        pLdrPacket.SessionID == (UInt32)0x9A8A7B6B &&
+                    if (pLdrPacket.LdrMsgSign == 0xDABA &&
+                        pLdrPacket.SessionID == 0x9A8A7B6B &&
                         pLdrPacket.Len >= 2)
                     {
-                        IPEndPoint tempRemoteEP = (IPEndPoint)targetMsgEp;
-                        byte[] address = tempRemoteEP.Address.GetAddressBytes();
-                        int IPdigit4 = address[3];
-
                         if (pLdrPacket.LdrData[1] == (MsgType | RESPONCE_MSK) && pLdrPacket.LdrData[2] == 0x00)
                             break;
                         if (pLdrPacket.LdrData[2] == 0x94)
@@ -1307,7 +1295,7 @@ namespace Deploy3G
             //check the response from the device
             LDRMsgENet pLdrPacket = new LDRMsgENet();
             byte[] bytes = new byte[100];
-            EndPoint targetMsgEp = new IPEndPoint((Int64)0, (int)0);
+            EndPoint targetMsgEp = new IPEndPoint(0, 0);
 
             LDRMsgENet msg = new LDRMsgENet();
 
@@ -1329,7 +1317,7 @@ namespace Deploy3G
 
                 ByteArrayToStructure(bytes, ref pLdrPacket);
 
-                if (pLdrPacket.LdrData[1] == 0xBC)
+                if (pLdrPacket.LdrData[1] == (DNT_SYS_CMDS | RESPONCE_MSK))
                 {
                     stream = pLdrPacket.LdrData;
                 }
