@@ -20,10 +20,10 @@ namespace Deploy3G
         /// Shared set-up for every constructor. The mode fields must be set before this runs,
         /// because the Load handler reads them.
         /// </summary>
-        private void initalizeClass(ProjectConfiguration projectNameProject, String lactiveProjectPath)
+        private void initalizeClass(ProjectConfiguration project, String lactiveProjectPath)
         {
             InitializeComponent();
-            activeProject = projectNameProject;
+            activeProject = project;
             activeProjectPath = lactiveProjectPath;
             xs = new System.Xml.Serialization.XmlSerializer(typeof(ProjectConfiguration));
             lblInstruct.Text = "";
@@ -41,30 +41,30 @@ namespace Deploy3G
         private int deviceIndex;
         private DeviceLocation[] nwkSelectDevices;
 
-        public DeviceClass(ProjectConfiguration projectNameProject, String lactiveProjectPath)
+        public DeviceClass(ProjectConfiguration project, String lactiveProjectPath)
         {
             configurationState = ADD_DEVICE;
-            initalizeClass(projectNameProject, lactiveProjectPath);
+            initalizeClass(project, lactiveProjectPath);
         }
 
-        public DeviceClass(ProjectConfiguration projectNameProject, String lactiveProjectPath, int DeviceID)
+        public DeviceClass(ProjectConfiguration project, String lactiveProjectPath, int DeviceID)
         {
             ModifyDevice = DeviceID;
             configurationState = MODIFY_DEVICE_CONFIGURATION;
-            initalizeClass(projectNameProject, lactiveProjectPath);
+            initalizeClass(project, lactiveProjectPath);
         }
 
         /// <summary>
         /// Edit-and-download mode. _SelItems must hold at least one device; more than one switches
         /// the dialog to the bulk IP update.
         /// </summary>
-        public DeviceClass(ProjectConfiguration projectNameProject, String lactiveProjectPath, DeviceConfiguration dconf, int DeviceID, DeviceLocation[] _SelItems)
+        public DeviceClass(ProjectConfiguration project, String lactiveProjectPath, DeviceConfiguration dconf, int DeviceID, DeviceLocation[] _SelItems)
         {
             nwkSelectDevices = _SelItems;
             configurationState = EDIT_DOWNLOAD_DEVICE_CONFIGURATION;
             currDeviceConfig = dconf;
             ModifyDevice = DeviceID;
-            initalizeClass(projectNameProject, lactiveProjectPath);
+            initalizeClass(project, lactiveProjectPath);
         }
 
         private void AddDevice_Load(object sender, EventArgs e)
@@ -474,9 +474,9 @@ namespace Deploy3G
                 gateWay[2] = txtGateWay1.Text.ToUpper().Trim().Length > 0 ? txtGateWay1.Text.ToUpper().Trim() : "n";
                 gateWay[3] = txtGateWay0.Text.ToUpper().Trim().Length > 0 ? txtGateWay0.Text.ToUpper().Trim() : "n";
 
-                String s = String.Empty;
-                String s2 = String.Empty;
-                String s3 = String.Empty;
+                String failedDevices = String.Empty;
+                String completedDevices = String.Empty;
+                String oldFirmwareDevices = String.Empty;
 
                 Form1.CurrentInstance.ScanProgressBar.Value = 0;
                 Form1.CurrentInstance.ScanProgressBar.Maximum = nwkSelectDevices.Length;
@@ -493,31 +493,31 @@ namespace Deploy3G
                     {
                         if (Convert.ToSingle(nwkSelectDevices[i].firmwareVersion, CultureInfo.InvariantCulture) < 6.28)
                         {
-                            s3 += nwkSelectDevices[i].DeviceId + ", ";
+                            oldFirmwareDevices += nwkSelectDevices[i].DeviceId + ", ";
                         }
                         else
                         {
-                            s += nwkSelectDevices[i].DeviceId + ", ";
+                            failedDevices += nwkSelectDevices[i].DeviceId + ", ";
                         }
                     }
                     else
                     {
-                        s2 += nwkSelectDevices[i].DeviceId + ", ";
+                        completedDevices += nwkSelectDevices[i].DeviceId + ", ";
                     }
 
                     Form1.CurrentInstance.ScanProgressBar.Increment(1);
                 }
 
-                String combMessage = "Download Completed on the following devices: \n" + s2;
+                String combMessage = "Download Completed on the following devices: \n" + completedDevices;
 
-                if (!String.IsNullOrEmpty(s))
+                if (!String.IsNullOrEmpty(failedDevices))
                 {
-                    combMessage += "\n\nDownload Errors on the folowing devices: \n" + s;
+                    combMessage += "\n\nDownload Errors on the folowing devices: \n" + failedDevices;
                 }
 
-                if(!String.IsNullOrEmpty(s3))
+                if(!String.IsNullOrEmpty(oldFirmwareDevices))
                 {
-                    combMessage += "\n\nFirmware 6.28 or newer required to download network mask and gateway data on the following devices: \n" + s3;
+                    combMessage += "\n\nFirmware 6.28 or newer required to download network mask and gateway data on the following devices: \n" + oldFirmwareDevices;
                 }
 
                 MessageBox.Show(combMessage, "Download Summary",MessageBoxButtons.OK);
@@ -690,7 +690,7 @@ namespace Deploy3G
             currDeviceConfig.NetworkMask = txtSubnetMask3.Text + "." + txtSubnetMask2.Text + "." + txtSubnetMask1.Text + "." + txtSubnetMask0.Text;
             currDeviceConfig.NetworkGateWay = txtGateWay3.Text + "." + txtGateWay2.Text + "." + txtGateWay1.Text + "." + txtGateWay0.Text;
             currDeviceConfig.UpStream=txtBxUpStream.Text;
-            currDeviceConfig.CB14 = (cbCB14.Checked)?"true":"false"; ;
+            currDeviceConfig.CB14 = (cbCB14.Checked)?"true":"false";
             currDeviceConfig.CW15 = txtCW15.Text;
             currDeviceConfig.NetworkIO = (chkboxRemoteIO.Checked) ? "true" : "false";
             
@@ -833,7 +833,7 @@ namespace Deploy3G
                 // and only if the device ID was not changed.
                 if (Form1.nwkInstance.DownloadConfiguration(currDeviceConfig, (byte)ModifyDevice) == true)
                 {
-                    MessageBox.Show("Configuration is successfully downloaded to device " + ((byte)ModifyDevice));
+                    MessageBox.Show("Configuration is successfully downloaded to device " + ModifyDevice);
                     if( activeProject != null  && Convert.ToInt16(currDeviceConfig.DeviceID) == ModifyDevice)
                     {
                         if(MessageBox.Show("Do you want to make the changes in the project as well?","Edit Device Configuration", MessageBoxButtons.YesNo, MessageBoxIcon.Question)==DialogResult.Yes)

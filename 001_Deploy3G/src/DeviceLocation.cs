@@ -16,7 +16,7 @@ namespace Deploy3G
                 // omits the second line.
                 return DeviceId.ToString() + " : "
                     + checkSum 
-                    + ((string.IsNullOrEmpty(firmwareVersion)) ? "" : "\nv" + firmwareVersion.ToString());
+                    + ((string.IsNullOrEmpty(firmwareVersion)) ? "" : "\nv" + firmwareVersion);
             }
         }
     }

@@ -62,7 +62,6 @@ namespace Deploy3G
 
         private void ForceOutputForm_Load(object sender, EventArgs e)
 		{
-            string remoteIO = config.NetworkIO;
             string ipList = String.Empty;
             string firmVersion = String.Empty;
 
@@ -80,13 +79,11 @@ namespace Deploy3G
             else
                 firmVersion = "<Not Found>";
 
-            string checkSum = deviceLocation.checkSum;
-                
             propertiesLabel.Text = "Device No: " + config.DeviceID +
-                                   "\nRemoteIO: " + remoteIO +
+                                   "\nRemoteIO: " + config.NetworkIO +
                                    "\n" + ipList +
                                    "\nFirmware ver: " + firmVersion +
-                                   "\nChecksum: " + checkSum;
+                                   "\nChecksum: " + deviceLocation.checkSum;
 
             // firmwareVersion stays 0 when the text is missing or fails to convert, so both cases
             // hide the force controls. The text "6.29" converts to the same float as 6.29f, so

@@ -32,10 +32,9 @@ namespace Deploy3G
                 {
                     // Each file is named exactly after the program, with no extension; an existing
                     // file of that name is overwritten.
-                    string x = directory.SelectedPath + "\\" + activeladderprograms.ElementAt(indexChecked).ProgramName;
-                    using System.IO.TextWriter file = new System.IO.StreamWriter(x);
-                    string y = activeladderprograms.ElementAt(indexChecked).Code;
-                    file.Write(y);
+                    string fileName = directory.SelectedPath + "\\" + activeladderprograms.ElementAt(indexChecked).ProgramName;
+                    using System.IO.TextWriter file = new System.IO.StreamWriter(fileName);
+                    file.Write(activeladderprograms.ElementAt(indexChecked).Code);
                     file.Close(); 
                 }
             }
