@@ -384,12 +384,12 @@ Public Class clsContact
                         FileId = FileIds.FT_TMR_NUMBER
                         ' Timer numbers run 1 to 25 and counter numbers 1 to 10, the same limits
                         ' the TMR and CNT addresses use elsewhere.
-                        If (TCIndex < 1 Or TCIndex > 25) Then Exit Function
+                        If (TCIndex < 1 Or TCIndex > MAX_TIMERS) Then Exit Function
 
                     Case enmTCType.UP_CNT, enmTCType.DN_CNT
 
                         FileId = FileIds.FT_CNT_NUMBER
-                        If (TCIndex < 1 Or TCIndex > 10) Then Exit Function
+                        If (TCIndex < 1 Or TCIndex > MAX_COUNTERS) Then Exit Function
 
                 End Select
 
@@ -423,7 +423,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A1FileID = FileIds.FT_REG_NUMBER
                         A1FileIndex = CInt(sFld)
-                        If (A1FileIndex > 25) Then Exit Function
+                        If (A1FileIndex > MAX_REGISTERS) Then Exit Function
                         If (A1FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -435,7 +435,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A1FileID = FileIds.FT_TMR_CURRENT
                         A1FileIndex = CInt(sFld)
-                        If (A1FileIndex > 25) Then Exit Function
+                        If (A1FileIndex > MAX_TIMERS) Then Exit Function
                         If (A1FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -447,7 +447,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A1FileID = FileIds.FT_CNT_CURRENT
                         A1FileIndex = CInt(sFld)
-                        If (A1FileIndex > 10) Then Exit Function
+                        If (A1FileIndex > MAX_COUNTERS) Then Exit Function
                         If (A1FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -459,7 +459,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A1FileID = FileIds.FT_CW_WORD
                         A1FileIndex = CInt(sFld)
-                        If (A1FileIndex > 62) Then Exit Function
+                        If (A1FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                         If (A1FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -489,7 +489,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A2FileID = FileIds.FT_REG_NUMBER
                         A2FileIndex = CInt(sFld)
-                        If (A2FileIndex > 25) Then Exit Function
+                        If (A2FileIndex > MAX_REGISTERS) Then Exit Function
                         If (A2FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -501,7 +501,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A2FileID = FileIds.FT_TMR_CURRENT
                         A2FileIndex = CInt(sFld)
-                        If (A2FileIndex > 25) Then Exit Function
+                        If (A2FileIndex > MAX_TIMERS) Then Exit Function
                         If (A2FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -513,7 +513,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A2FileID = FileIds.FT_CNT_CURRENT
                         A2FileIndex = CInt(sFld)
-                        If (A2FileIndex > 10) Then Exit Function
+                        If (A2FileIndex > MAX_COUNTERS) Then Exit Function
                         If (A2FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -525,7 +525,7 @@ Public Class clsContact
                     If (IsNumericByte(sFld) = True) Then
                         A2FileID = FileIds.FT_CW_WORD
                         A2FileIndex = CInt(sFld)
-                        If (A2FileIndex > 62) Then Exit Function
+                        If (A2FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                         If (A2FileIndex < 1) Then Exit Function
                     Else
                         Exit Function
@@ -561,9 +561,9 @@ Public Class clsContact
                         ' The upper limit depends on the type, and the shared lower limit is
                         ' checked once afterwards.
                         If (FileId = FileIds.FT_CNT_NUMBER) Then
-                            If (FileIndex > 10) Then Exit Function
+                            If (FileIndex > MAX_COUNTERS) Then Exit Function
                         ElseIf (FileId = FileIds.FT_TMR_NUMBER) Then
-                            If (FileIndex > 25) Then Exit Function
+                            If (FileIndex > MAX_TIMERS) Then Exit Function
                         End If
                         If (FileIndex < 1) Then Exit Function
                     Else
@@ -589,7 +589,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_REG_NUMBER
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_REGISTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -599,7 +599,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_TMR_CURRENT
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_TIMERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -609,7 +609,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_CNT_CURRENT
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 10) Then Exit Function
+                        If (FileIndex > MAX_COUNTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -619,7 +619,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_CW_WORD
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 62) Then Exit Function
+                        If (FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -648,7 +648,7 @@ Public Class clsContact
                     FileId = FileIds.FT_REG_NUMBER
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_REGISTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -656,7 +656,7 @@ Public Class clsContact
                     FileId = FileIds.FT_CW_WORD
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 62) Then Exit Function
+                        If (FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -680,7 +680,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_REG_NUMBER
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_REGISTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -690,7 +690,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_TMR_CURRENT
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_TIMERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -700,7 +700,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_CNT_CURRENT
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 10) Then Exit Function
+                        If (FileIndex > MAX_COUNTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -710,7 +710,7 @@ Public Class clsContact
                     A1FileID = FileIds.FT_CW_WORD
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 62) Then Exit Function
+                        If (FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -734,7 +734,7 @@ Public Class clsContact
                     FileId = FileIds.FT_REG_NUMBER
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_REGISTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -743,7 +743,7 @@ Public Class clsContact
                     FileId = FileIds.FT_TMR_TEMP
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 25) Then Exit Function
+                        If (FileIndex > MAX_TIMERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -753,7 +753,7 @@ Public Class clsContact
                     FileId = FileIds.FT_CNT_TEMP
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 10) Then Exit Function
+                        If (FileIndex > MAX_COUNTERS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -762,7 +762,7 @@ Public Class clsContact
                     FileId = FileIds.FT_CW_WORD
                     If (IsNumericByte(AddressField2) = True) Then
                         FileIndex = CInt(AddressField2)
-                        If (FileIndex > 62) Then Exit Function
+                        If (FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                     Else
                         Exit Function
                     End If
@@ -847,7 +847,7 @@ Public Class clsContact
                 FileId = FileIds.FT_BIN_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 40) Then Exit Function
+                    If (FileIndex > MAX_BITS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -858,7 +858,7 @@ Public Class clsContact
                 FileId = FileIds.FT_IN_TYPE
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 72) Then Exit Function
+                    If (FileIndex > MAX_INPUTS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -869,7 +869,7 @@ Public Class clsContact
                 FileId = FileIds.FT_OUT_TYPE
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 72) Then Exit Function
+                    If (FileIndex > MAX_OUTPUTS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     ' Outputs may also be named 1A to 4B, which map to 1 to 8 in the order 1A, 1B,
@@ -891,7 +891,7 @@ Public Class clsContact
                 FileId = FileIds.FT_CB_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 25) Then Exit Function
+                    If (FileIndex > MAX_CONTROL_BITS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -902,7 +902,7 @@ Public Class clsContact
                 FileId = FileIds.FT_REG_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 25) Then Exit Function
+                    If (FileIndex > MAX_REGISTERS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -919,7 +919,7 @@ Public Class clsContact
                 FileId = FileIds.FT_CW_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 62) Then Exit Function
+                    If (FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -936,7 +936,7 @@ Public Class clsContact
                 FileId = FileIds.FT_TMR_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 25) Then Exit Function
+                    If (FileIndex > MAX_TIMERS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -958,7 +958,7 @@ Public Class clsContact
                 FileId = FileIds.FT_CNT_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 10) Then Exit Function
+                    If (FileIndex > MAX_COUNTERS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -996,7 +996,7 @@ Public Class clsContact
                 FileId = FileIds.FT_BIN_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 40) Then Exit Function
+                    If (FileIndex > MAX_BITS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -1007,7 +1007,7 @@ Public Class clsContact
                 FileId = FileIds.FT_IN_TYPE
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 72) Then Exit Function
+                    If (FileIndex > MAX_INPUTS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -1018,7 +1018,7 @@ Public Class clsContact
                 FileId = FileIds.FT_OUT_TYPE
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 72) Then Exit Function
+                    If (FileIndex > MAX_OUTPUTS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     FileIndex = 0
@@ -1037,7 +1037,7 @@ Public Class clsContact
                 FileId = FileIds.FT_CB_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 25) Then Exit Function
+                    If (FileIndex > MAX_CONTROL_BITS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -1048,7 +1048,7 @@ Public Class clsContact
                 FileId = FileIds.FT_CW_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 62) Then Exit Function
+                    If (FileIndex > MAX_CONTROL_WORDS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -1065,7 +1065,7 @@ Public Class clsContact
                 FileId = FileIds.FT_REG_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 25) Then Exit Function
+                    If (FileIndex > MAX_REGISTERS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -1082,7 +1082,7 @@ Public Class clsContact
                 FileId = FileIds.FT_TMR_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 25) Then Exit Function
+                    If (FileIndex > MAX_TIMERS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function
@@ -1102,7 +1102,7 @@ Public Class clsContact
                 FileId = FileIds.FT_CNT_BIT
                 If (IsNumericByte(AddressField2) = True) Then
                     FileIndex = CInt(AddressField2)
-                    If (FileIndex > 10) Then Exit Function
+                    If (FileIndex > MAX_COUNTERS) Then Exit Function
                     If (FileIndex < 1) Then Exit Function
                 Else
                     Exit Function

@@ -46,7 +46,7 @@ Public Class clsLadderProgram
         FileOpen(2, LadderFile, OpenMode.Input)
         Dim desc As String = ""
         Input(2, desc)
-        If Not (desc = "NetX Ladder File V1.0" Or desc = "NetX Ladder File V2.0") Then
+        If Not (desc = LadderFileSignature Or desc = LdrE_FileSignature) Then
             MsgBox("Bad file format/Version. Unable to load ladder file", MsgBoxStyle.Critical)
             FileClose(2)
             Return ReadProgram
